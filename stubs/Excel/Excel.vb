@@ -125,9 +125,11 @@ Namespace Microsoft.Office.Interop.Excel
 
     Public Class Range
         Private ReadOnly _range As IXLRange
+        Private ReadOnly _style As IXLStyle
 
-        Friend Sub New(ByVal range As IXLRange)
+        Friend Sub New(ByVal range As IXLRange, Optional ByVal style As IXLStyle = Nothing)
             _range = range
+            _style = If(style, range.Style)
         End Sub
 
         Default Public Property Item(ByVal RowIndex As Object, ByVal ColumnIndex As Object) As Object
@@ -164,31 +166,32 @@ Namespace Microsoft.Office.Interop.Excel
 
         Public ReadOnly Property Font As Font
             Get
-                Return New Font(_range.Style.Font)
+                Return New Font(_style.Font)
             End Get
         End Property
 
         Public Property HorizontalAlignment As XlHAlign
             Get
-                Return _range.Style.Alignment.Horizontal
+                Return _style.Alignment.Horizontal
             End Get
             Set(ByVal value As XlHAlign)
-                _range.Style.Alignment.Horizontal = value
+                _style.Alignment.Horizontal = value
             End Set
         End Property
 
         Public Property NumberFormat As String
             Get
-                Return _range.Style.NumberFormat.Format
+                Return _style.NumberFormat.Format
             End Get
             Set(ByVal value As String)
-                _range.Style.NumberFormat.Format = value
+                _style.NumberFormat.Format = value
             End Set
         End Property
 
         Public ReadOnly Property EntireColumn As Range
             Get
-                Return New Range(_range.Worksheet.Range(1, _range.RangeAddress.FirstAddress.ColumnNumber, XLHelper.MaxRowNumber, _range.RangeAddress.LastAddress.ColumnNumber))
+                Dim first = _range.RangeAddress.FirstAddress.ColumnNumber, last = _range.RangeAddress.LastAddress.ColumnNumber
+                Return New Range(_range.Worksheet.Range(1, first, XLHelper.MaxRowNumber, last), _range.Worksheet.Columns(first, last).Style)
             End Get
         End Property
 
