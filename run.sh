@@ -5,6 +5,7 @@
 #   ./run.sh web    start the web application at http://127.0.0.1:$WEB_PORT/
 set -euo pipefail
 cd "$(dirname "$0")"
+export MSBUILDDISABLENODEREUSE=1   # a build node kept from an earlier step would run the tests without the display
 SQL_PORT=14330          # the port that src/App.config and src/Web.config name
 EMPTY_SQL_PORT=14331    # a database with no rows, for the tests
 WEB_PORT=${WEB_PORT:-8089}
