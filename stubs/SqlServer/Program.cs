@@ -113,7 +113,7 @@ static class Tds
             if (type == Rpc) reply.ReturnStatus();
             reply.Done(done, (ushort)(reader.RecordsAffected >= 0 ? 0x10 : 0), Math.Max(reader.RecordsAffected, 0));
         }
-        catch (Exception e) when (e is SqliteException || e is NotSupportedException || e is FormatException)
+        catch (Exception e)
         {
             reply.Error(e.Message);
             reply.Done(done, 0x02, 0);
