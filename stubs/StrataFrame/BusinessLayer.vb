@@ -16,7 +16,6 @@ Namespace MicroFour.StrataFrame.Business
 
         Private _table As DataTable
         Private _index As Integer
-        Private ReadOnly _brokenRules As New List(Of String)
 
         Public Event CheckRulesOnCurrentRow(ByVal e As CheckRulesEventArgs)
         Public Event SetDefaultValues()
@@ -68,8 +67,8 @@ Namespace MicroFour.StrataFrame.Business
             AddBrokenRule(Field.ToString(), ErrorMessage)
         End Sub
 
+        ''' <summary>Rules are declared by the business objects but never checked: no job saves a row.</summary>
         Protected Sub AddBrokenRule(ByVal FieldName As String, ByVal ErrorMessage As String)
-            _brokenRules.Add(FieldName & ": " & ErrorMessage)
         End Sub
 
         Protected Sub AddBrokenRuleByKey(ByVal Field As [Enum], ByVal ErrorMessageKey As String)
