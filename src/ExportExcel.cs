@@ -40,7 +40,7 @@ namespace ExportExcel
 			StringBuilder sb = new StringBuilder();
 			sb.Append(sHead);
 
-			sb.Append("<tr>");
+			sb.Append("<table><tr>");
 			// Headers must hold strings only, since each item is cast to string in this loop.
 			foreach(string rowHeader in Headers)
 			{
@@ -67,6 +67,7 @@ namespace ExportExcel
 					sb.Append("</tr>\n");
 				}
 			}
+			sb.Append("</table>");
 			sb.Append(sRear);
 			return sb.ToString();
 		}
@@ -115,13 +116,13 @@ namespace ExportExcel
 			// The title row spans the widest row added; with no rows added the span is zero.
 			if(_title!=null)
 			{
-				sb.Append("<tr>");
+				sb.Append("<table><tr>");
 				sb.Append("<td colspan='");
 				sb.Append( _columns.ToString());
 				sb.Append("'>");
 				sb.Append(WebUtility.HtmlEncode(_title));
 				sb.Append("</td>\n");
-				sb.Append("</tr>\n");
+				sb.Append("</tr></table>\n");
 			}
 
 

@@ -43,8 +43,9 @@ Public Class Form1
 
                 InfoBox.WarningBox("No data", "There is not information to generate the Excel sheet", Me)
             Else
-                ' The instance is kept in a field so FormClosing can quit it.
-                mExcelApp = New Excel.Application()
+                ' The instance is kept in a field so FormClosing can quit it; a second export adds a
+                ' workbook to the same instance.
+                If mExcelApp Is Nothing Then mExcelApp = New Excel.Application()
                 mExcelApp.Visible = True
                 objBook = mExcelApp.Workbooks.Add
                 ' Get a reference to the first sheet of the workbook.
@@ -191,7 +192,7 @@ Public Class Form1
                     objSheet.Cells(i, "B") = "=Count(D3:D" + (i - 1).ToString + ")" + "-" & ocount
                     objSheet.Cells(i, "C") = "Totals:"
                     objSheet.Cells(i, "D") = "=Sum(D3:D" + (i - 1).ToString + ")" + "-" & ototal
-                    objSheet.Cells(i, "E") = "=Sum(E3:E" + (i - 1).ToString + ")" + "-" & osubtotal
+                    objSheet.Cells(i, "E") = "=Sum(E3:E" + (i - 1).ToString + ")" + "-" & osubtotal.ToString(Globalization.CultureInfo.InvariantCulture)
 
                     Dim oRng As Excel.Range
                     oRng = objSheet.Range("A" + i.ToString + ":F" + i.ToString)

@@ -27,20 +27,20 @@ namespace ExportExcel.Controllers
             DataSet RecordSet = GetRecordsFromDatabase();
             StringBuilder strData = new StringBuilder();
             // An HTML table sent as an .xls file; the spreadsheet application opens it, and cell
-            // values are written without encoding.
+            // values are HTML-encoded.
             strData.Append("<table>");
             string[] fields = RecordSet.Tables[0].Columns.Cast<DataColumn>()
                                    .Select(x => x.ColumnName).ToArray();
             strData.Append("<tr>");
             foreach (string field in fields)
-                strData.Append("<td>" + field + "</td>");
+                strData.Append("<td>" + HttpUtility.HtmlEncode(field) + "</td>");
             strData.Append("</tr>");
             foreach (DataRow row in RecordSet.Tables[0].Rows)
             {
                 strData.Append("<tr>");
                 foreach (DataColumn col in RecordSet.Tables[0].Columns)
                 {
-                    strData.Append("<td>" + row[col] + "</td>");
+                    strData.Append("<td>" + HttpUtility.HtmlEncode(row[col]) + "</td>");
                 }
                 strData.Append("</tr>");
             }
@@ -100,6 +100,9 @@ namespace ExportExcel.Controllers
             }
 
             ((Excel._Worksheet)sheet).SaveAs(@"e:\" + sheet.Name);
+            excelApp2.Quit();
+            Marshal.ReleaseComObject(sheet);
+            Marshal.ReleaseComObject(excelApp2);
           
             return RedirectToAction("Index");
         }

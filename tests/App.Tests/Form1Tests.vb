@@ -37,7 +37,10 @@ Public Class Form1Tests
     Public Sub Export_then_close_leaves_workbook_grouped_by_order_with_totals()
         IO.File.Delete("Book1.xlsx")
         Using form = StartForm()
+            ' A decimal-comma locale must not change the formulas.
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
             form.Button1.PerformClick()
+            Threading.Thread.CurrentThread.CurrentCulture = Globalization.CultureInfo.InvariantCulture
             Assert.False(IO.File.Exists("Book1.xlsx"))
             form.Close()
         End Using

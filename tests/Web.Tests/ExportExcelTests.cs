@@ -21,9 +21,9 @@ public class ExportExcelTests
         var html = ExportExcel.ExportExcel.Export(data, new ArrayList { "Name", "A<B" });
 
         Assert.StartsWith("<!DOCTYPE HTML", html);
-        Assert.EndsWith("<tr><td>Name</td>\n<td>A&lt;B</td>\n</tr>\n"
+        Assert.EndsWith("<BODY><table><tr><td>Name</td>\n<td>A&lt;B</td>\n</tr>\n"
             + "<tr><td>Tea &amp; herbs</td>\n<td></td>\n</tr>\n"
-            + "<tr><td>&lt;b&gt;</td>\n</tr>\n</BODY></HTML>", html);
+            + "<tr><td>&lt;b&gt;</td>\n</tr>\n</table></BODY></HTML>", html);
     }
 
     [Fact]
@@ -37,7 +37,7 @@ public class ExportExcelTests
         sheet.AddRow(Row("<Tea>", "2", "4.25"));
         sheet.EndTable();
 
-        Assert.EndsWith("<tr><td colspan='3'>Sales &amp; returns</td>\n</tr>\n"
+        Assert.EndsWith("<BODY><table><tr><td colspan='3'>Sales &amp; returns</td>\n</tr></table>\n"
             + "<tr><td colspan='1'>Q1</td></tr>"
             + "<table cellspacing=\"0\" rules=\"all\" border=\"1\" id=\"DataGrid1\" style=\"border-collapse:collapse;\">"
             + "<tr><td colspan='1'>Item</td><td colspan='1'>Qty</td><td colspan='1'>Price</td></tr>"

@@ -38,6 +38,7 @@ public class WebTests
         Assert.Equal(new[] { "SaleId", "Customer", "Product", "Quantity", "Amount", "SaleDate" }, rows[0]);
         Assert.Equal(new[] { "1", "2", "3" }, rows.Skip(1).Select(row => row[0]));
         Assert.Equal(new[] { "Chen Wei", "Espresso cup", "6" }, rows[3].Skip(1).Take(3));
+        Assert.Equal(new[] { "Bob &lt;Builder&gt;", "Tea &amp; herbs" }, rows[2].Skip(1).Take(2));
     }
 
     [Fact]
