@@ -67,8 +67,8 @@ namespace ExportExcel.Controllers
             DataSet RecordSet = GetRecordsFromDatabase();
             // Starts the installed Excel application through COM by its class id; this needs Excel
             // on the server.
-            Type test2 = Marshal.GetTypeFromCLSID(new Guid("00024500-0000-0000-C000-000000000046"));  
-            Excel.Application excelApp2 = (Excel.Application)Activator.CreateInstance(test2);  
+            Type excelType = Marshal.GetTypeFromCLSID(new Guid("00024500-0000-0000-C000-000000000046"));  
+            Excel.Application excelApp2 = (Excel.Application)Activator.CreateInstance(excelType);  
             excelApp2.Visible = true;
             excelApp2.Workbooks.Add(Type.Missing);
 
