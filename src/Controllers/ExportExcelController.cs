@@ -99,7 +99,7 @@ namespace ExportExcel.Controllers
                 }
             }
 
-            ((Excel._Worksheet)sheet).SaveAs(@"e:\" + sheet.Name);
+            sheet.SaveAs(@"e:\" + sheet.Name);
             excelApp2.Quit();
             Marshal.ReleaseComObject(sheet);
             Marshal.ReleaseComObject(excelApp2);

@@ -68,7 +68,7 @@ Namespace Microsoft.Office.Interop.Excel
         End Property
     End Class
 
-    Public Class _Worksheet
+    Public Class Worksheet
         Private ReadOnly _book As Workbook
         Private ReadOnly _sheet As IXLWorksheet
 
@@ -112,14 +112,6 @@ Namespace Microsoft.Office.Interop.Excel
 
         Public Sub SaveAs(ByVal Filename As String)
             _book.SaveAs(Filename)
-        End Sub
-    End Class
-
-    Public Class Worksheet
-        Inherits _Worksheet
-
-        Friend Sub New(ByVal book As Workbook, ByVal sheet As IXLWorksheet)
-            MyBase.New(book, sheet)
         End Sub
     End Class
 
